@@ -1,0 +1,9 @@
+Public Class InvoiceItem
+    Public Property Quantity As Integer
+    Public Property Description As String
+    Public Property Price As Decimal
+    ''' <summary>
+    ''' Kept as set; changing Quantity or Price never updates it.
+    ''' </summary>
+    Public Property LineTotal As Decimal
+End Class
