@@ -631,7 +631,7 @@ Public Class Form1
             If LoginForm1.currentLoggedInUser IsNot Nothing Then
                 Dim currentUsername As String = LoginForm1.currentLoggedInUser.username
                 ' Reads the user record from a database separate from fbClient, keyed by username.
-                Dim sClient As New FirebaseClient("https://security-db.example/")
+                Dim sClient As FirebaseClient = FirebaseModule.GetSecurityClient()
                 remoteUser = Await sClient.Child("users").Child(currentUsername).OnceSingleAsync(Of UserInfo)()
 
                 If remoteUser IsNot Nothing Then
@@ -644,6 +644,10 @@ Public Class Form1
                     My.Settings.AccentColor = remoteUser.AccentColor
                     My.Settings.CompanyContactEmail = remoteUser.CompanyContactEmail
                     My.Settings.CompanyContact = remoteUser.CompanyContact
+                    My.Settings.ItemCol1 = remoteUser.ItemCol1
+                    My.Settings.ItemCol2 = remoteUser.ItemCol2
+                    My.Settings.ItemCol3 = remoteUser.ItemCol3
+                    My.Settings.ItemCol4 = remoteUser.ItemCol4
 
                     ' Separate cloud sync for Logo settings
                     If IsNumeric(remoteUser.LogoWidth) Then My.Settings.LogoWidth = CStr(CInt(remoteUser.LogoWidth))
@@ -798,7 +802,7 @@ Public Class Form1
             ' CRITICAL: Clear persistent RAM cache before logging out
             cachedLogo = Nothing
             logoDownloadTask = Nothing
-            Dim sClient As FirebaseClient = LoginForm1.GetSecurityClient()
+            Dim sClient As FirebaseClient = FirebaseModule.GetSecurityClient()
 
             If LoginForm1.currentLoggedInUser IsNot Nothing Then
                 ' LoggedIn is set to 0 on the user's record to mark the account as signed out.
@@ -832,7 +836,7 @@ Public Class Form1
 
             If Not String.IsNullOrEmpty(usernameToClear) Then
                 usernameToClear = usernameToClear.Trim()
-                Dim sClient As FirebaseClient = LoginForm1.GetSecurityClient()
+                Dim sClient As FirebaseClient = FirebaseModule.GetSecurityClient()
                 Await sClient.Child("users").Child(usernameToClear).Child("LoggedIn").PutAsync(0)
             End If
         Catch ex As Exception

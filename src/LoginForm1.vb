@@ -32,7 +32,7 @@ Public Class LoginForm1
             Dim currentVersion As String = Application.ProductVersion
 
             ' 2. Get Required Version from Firebase
-            Dim security = GetSecurityClient()
+            Dim security = FirebaseModule.GetSecurityClient()
             Dim requiredVersion As String = Await security.Child("AppMeta").Child("LatestVersion").OnceSingleAsync(Of String)()
 
             ' 3. Compare and Force Update
@@ -75,7 +75,7 @@ Public Class LoginForm1
 
         Try
             ' 2. Connect to Firebase Security DB
-            Dim security = GetSecurityClient()
+            Dim security = FirebaseModule.GetSecurityClient()
 
             ' 3. Fetch All Users (Includes Active & Inactive)
             ' We want to check status locally to give a specific "Locked" message
