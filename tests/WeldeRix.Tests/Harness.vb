@@ -157,7 +157,10 @@ Public Module Harness
     Public Sub WaitFor(condition As Func(Of Boolean), what As String, Optional seconds As Integer = 30)
         Dim until = DateTime.Now.AddSeconds(seconds)
         Do Until Ui(condition)
-            If DateTime.Now > until Then Throw New TimeoutException("Timed out waiting for " & what)
+            If DateTime.Now > until Then
+                Dim box = OpenMessageBox()
+                Throw New TimeoutException("Timed out waiting for " & what & If(box Is Nothing, "", ", with a message box open: " & CStr(PrivateField(box, "msgbox_text"))))
+            End If
             Thread.Sleep(100)
         Loop
     End Sub
@@ -209,7 +212,10 @@ Public Module Harness
     Public Sub SelectInvoice(f As Global.WeldeRix.Form1, number As String)
         Ui(Sub() f.btnClear.PerformClick())
         Dim row = Ui(Function() f.dgvInvoices.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("Invoice").Value) = number).Index)
-        UiPost(Sub() Raise(f.dgvInvoices, "OnCellClick", New DataGridViewCellEventArgs(1, row)))
+        UiPost(Sub()
+                   f.dgvInvoices.CurrentCell = f.dgvInvoices.Rows(row).Cells(1)
+                   Raise(f.dgvInvoices, "OnCellClick", New DataGridViewCellEventArgs(1, row))
+               End Sub)
         WaitFor(Function() f.txtInvoiceNum.Text = number AndAlso f.txtAttention.Text <> "" AndAlso f.dgvInvoiceItems.Rows.Count > 1, "invoice " & number)
     End Sub
 
