@@ -1,9 +1,10 @@
 /* Part of the stand-in for the printer "Microsoft Print to PDF". Mono draws a printed page with
  * libgdiplus into the PostScript file that the printer receives, but this libgdiplus places text on
  * such a page in points while it places lines, shapes and images in the page unit (hundredths of
- * an inch), so text lands 100/72 too far right and down, or off the page. Mono's dllmap (see
- * mono-config) sends GdipDrawString here: text drawn on a PostScript page in that unit gets its
- * layout box converted to points, and all other text goes to libgdiplus unchanged. */
+ * an inch), so text lands 100/72 too far right and down, or off the page. Mono's dllmap (in the
+ * configuration that stubs/setup.sh writes) sends GdipDrawString here: text drawn on a PostScript
+ * page in that unit gets its layout box converted to points, and all other text goes to libgdiplus
+ * unchanged. */
 #include <dlfcn.h>
 
 /* The two cairo calls used, declared here so that only the cairo library libgdiplus uses is needed. */
