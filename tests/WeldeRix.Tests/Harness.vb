@@ -25,8 +25,11 @@ Public Module Harness
     Private logo As HttpListener
     Private mainWindow As Global.WeldeRix.Form1
 
-    ''' <summary>LogInCount on the server before the sign-in, and the invoice number the main window first showed.</summary>
-    Public LoginsBefore As Integer, NumberAtLoad As String
+    ''' <summary>
+    ''' LogInCount on the server before the sign-in, the user's record right after it (a child process of
+    ''' ExitTests signs in and out again), and the invoice number the main window first showed.
+    ''' </summary>
+    Public LoginsBefore As Integer, UserAfterSignIn As JToken, NumberAtLoad As String
 
     Public Sub Start()
         SyncLock Gate
@@ -102,6 +105,7 @@ Public Module Harness
                         f = Global.WeldeRix.My.MyProject.Forms.Form1
                         Return f.Visible AndAlso f.dgvInvoices.Rows.Count > 0 AndAlso f.dgvInvoiceItems.Columns.Count = 4
                     End Function, "the main window")
+            UserAfterSignIn = Db($"users/{User}")
             NumberAtLoad = Ui(Function() f.txtInvoiceNum.Text)
             mainWindow = f
             Return f

@@ -7,8 +7,8 @@ Public Class LoginTests
     <Fact>
     Public Sub SignInOpensTheMainWindowAndCountsTheLogin()
         Dim f = SignedIn()
-        Assert.Equal(LoginsBefore + 1, Db($"users/{User}/LogInCount").ToObject(Of Integer)())
-        Assert.Equal(1, Db($"users/{User}/LoggedIn").ToObject(Of Integer)())
+        Assert.Equal(LoginsBefore + 1, UserAfterSignIn.Value(Of Integer)("LogInCount"))
+        Assert.Equal(1, UserAfterSignIn.Value(Of Integer)("LoggedIn"))
         Assert.True(Ui(Function() f.Visible AndAlso Not Login().Visible))
         Assert.Equal(User, LoginForm1.currentLoggedInUser.username)
     End Sub
