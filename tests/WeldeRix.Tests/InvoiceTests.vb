@@ -22,7 +22,7 @@ Public Class InvoiceTests
         Dim number = Ui(Function() f.txtInvoiceNum.Text)
         UiPost(Sub() f.btnSave.PerformClick())
         Assert.Equal(": New Invoice Saved!", Dialog())
-        WaitFor(Function() f.dgvInvoices.Rows.Cast(Of DataGridViewRow)().Any(Function(r) CStr(r.Cells("Client").Value) = client), "the saved invoice in the history")
+        WaitFor(Function() HistoryRow(f, "Client", client) IsNot Nothing AndAlso f.txtInvoiceNum.Text <> number, "the saved invoice in the history")
         Return number
     End Function
 
@@ -69,6 +69,7 @@ Public Class InvoiceTests
         Ui(Sub() f.txtClient.Text = "Umhlanga Marine (Pty) Ltd")
         UiPost(Sub() f.btnSave.PerformClick())
         Assert.Equal(": Invoice Updated!", Dialog())
+        WaitFor(Function() f.txtInvoiceNum.Text <> "INV-0012", "the form reset")
         Assert.Equal("Umhlanga Marine (Pty) Ltd", Db(Invoices & "/-OA1l0Hq8Wc5dK9sP2eV/RemoteClient").ToString())
         Assert.Equal(count, Db(Invoices).Count())
 
