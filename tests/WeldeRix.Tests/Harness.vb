@@ -57,9 +57,9 @@ Public Module Harness
         Loop
         dir = Path.Combine(dir, "stubs", "firebase-server")
         Dim port = FreePort()
-        server = Process.Start(New ProcessStartInfo(Path.Combine(dir, "node_modules/.bin/firebase-server"),
-                                                    $"-e -a 127.0.0.1 -p {port} -f seed.json") With {.WorkingDirectory = dir, .UseShellExecute = False})
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() server.Kill()
+        ' The shell stops the server when this process ends and its input closes, however the test host ends it.
+        server = Process.Start(New ProcessStartInfo("/bin/sh", $"-c ""node_modules/.bin/firebase-server -e -a 127.0.0.1 -p {port} -f seed.json & read _; kill $!""") With
+                               {.WorkingDirectory = dir, .UseShellExecute = False, .RedirectStandardInput = True})
         Environment.SetEnvironmentVariable("FIREBASE_DATABASE_EMULATOR_HOST", "127.0.0.1:" & port)
         Dim until = DateTime.Now.AddSeconds(30)
         Do
@@ -86,11 +86,15 @@ Public Module Harness
             If mainWindow IsNot Nothing Then Return mainWindow
             Start()
             ServeLogo()
-            ' Under a test host the program's App.config is not the configuration file, and Mono saves a
-            ' setting it holds only as a default as empty: the value is set as App.config gives it.
+            ' A new user's settings. Under a test host the program's App.config is not the configuration
+            ' file, and Mono saves a setting it holds only as a default as empty: FBDBURL is set as App.config gives it.
             Dim config = ConfigurationManager.OpenExeConfiguration(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WeldeRix.exe"))
             Dim settings = CType(config.GetSection("userSettings/WeldeRix.My.MySettings"), ClientSettingsSection)
-            Global.WeldeRix.My.MySettings.Default.FBDBURL = settings.Settings.Get("FBDBURL").Value.ValueXml.InnerText
+            Dim mySettings = Global.WeldeRix.My.MySettings.Default
+            For Each setting As SettingsProperty In mySettings.Properties
+                mySettings(setting.Name) = setting.DefaultValue
+            Next
+            mySettings.FBDBURL = settings.Settings.Get("FBDBURL").Value.ValueXml.InnerText
             LoginsBefore = Db($"users/{User}/LogInCount").ToObject(Of Integer)()
             UiPost(Sub()
                        Dim login = Global.WeldeRix.My.MyProject.Forms.LoginForm1
