@@ -38,12 +38,6 @@ Namespace Firebase.Database.Query
                 For Each p As JProperty In DirectCast(node, JObject).Properties()
                     items.Add(New FirebaseObject(Of T)(p.Name, p.Value.ToObject(Of T)()))
                 Next
-            ElseIf node.Type = JTokenType.Array Then
-                Dim i = 0
-                For Each v In node
-                    If v.Type <> JTokenType.Null Then items.Add(New FirebaseObject(Of T)(i.ToString(), v.ToObject(Of T)()))
-                    i += 1
-                Next
             End If
             Return items
         End Function

@@ -183,9 +183,8 @@ Public Module Harness
         WaitFor(Function() OpenMessageBox() IsNot Nothing, "a message box")
         Dim box = OpenMessageBox()
         Return Ui(Function()
-                      Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic
-                      Dim text = CStr(box.GetType().GetField("msgbox_text", flags).GetValue(box))
-                      Dim buttons = CType(box.GetType().GetField("buttons", flags).GetValue(box), Button())
+                      Dim text = CStr(PrivateField(box, "msgbox_text"))
+                      Dim buttons = CType(PrivateField(box, "buttons"), Button())
                       buttons.First(Function(b) b IsNot Nothing AndAlso b.Text.Replace("&", "") = button).PerformClick()
                       Return box.Text & ": " & text
                   End Function)

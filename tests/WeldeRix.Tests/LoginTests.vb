@@ -4,6 +4,14 @@ Imports WeldeRix
 
 Public Class LoginTests
 
+    Private Shared Function NewLoginWindow() As LoginForm1
+        Return Ui(Function()
+                      Dim window As New LoginForm1()
+                      window.Show()
+                      Return window
+                  End Function)
+    End Function
+
     <Fact>
     Public Sub SignInOpensTheMainWindowAndCountsTheLogin()
         Dim f = SignedIn()
@@ -17,11 +25,7 @@ Public Class LoginTests
     Public Sub RefusedSignInsShowTheirMessageAndStayOnTheLoginWindow()
         Start()
         Dim signedInUser = LoginForm1.currentLoggedInUser
-        Dim window = Ui(Function()
-                            Dim w As New LoginForm1()
-                            w.Show()
-                            Return w
-                        End Function)
+        Dim window = NewLoginWindow()
         Try
             For Each attempt In {({"thandi", "wrong", "Login Failed: Invalid Username or Password."}),
                                  ({"sipho", "arc123", "Account Locked: This account has been suspended. Please contact your administrator."}),
@@ -56,10 +60,7 @@ Public Class LoginTests
             DbDelete("AppMeta")
             Ui(Sub() window.Close())
         End Try
-        Ui(Sub()
-               window = New LoginForm1()
-               window.Show()
-           End Sub)
+        window = NewLoginWindow()
         Threading.Thread.Sleep(1500)
         Assert.Null(OpenMessageBox())
         Ui(Sub() window.Close())
@@ -68,11 +69,7 @@ Public Class LoginTests
     <Fact>
     Public Sub ForgotPasswordShowsTheResetHelp()
         Start()
-        Dim window = Ui(Function()
-                            Dim w As New LoginForm1()
-                            w.Show()
-                            Return w
-                        End Function)
+        Dim window = NewLoginWindow()
         UiPost(Sub() Raise(window.LinkLabel1, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(window.LinkLabel1.Links(0))))
         Assert.StartsWith("Password Reset Help: To reset your password, please contact WeldeRix support:", Dialog())
         Ui(Sub() window.Close())
