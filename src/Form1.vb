@@ -426,9 +426,11 @@ Public Class Form1
         For Each row As DataGridViewRow In dgvInvoiceItems.Rows
             If Not row.IsNewRow Then
                 ' Get values from grid cells safely
-                Dim qty As Integer = If(row.Cells(0).Value Is Nothing, 0, CInt(row.Cells(0).Value))
+                Dim qty As Decimal = 0
+                Decimal.TryParse(row.Cells(0).Value?.ToString(), qty)
                 Dim desc As String = If(row.Cells(1).Value Is Nothing, "", row.Cells(1).Value.ToString())
-                Dim price As Decimal = If(row.Cells(2).Value Is Nothing, 0, CDec(row.Cells(2).Value))
+                Dim price As Decimal = 0
+                Decimal.TryParse(row.Cells(2).Value?.ToString(), price)
                 Dim lineTotal As Decimal = If(row.Cells(3).Value Is Nothing, 0, CDec(row.Cells(3).Value))
 
                 Dim currentItem As New InvoiceItem With {
@@ -572,6 +574,7 @@ Public Class Form1
 
         Catch ex As Exception
             ' Error handling
+            MessageBox.Show("Error loading invoices: " & ex.Message)
         End Try
     End Function
 
@@ -663,7 +666,8 @@ Public Class Form1
                                                             Using httpClient As New HttpClient()
                                                                 Dim logoBytes As Byte() = Await httpClient.GetByteArrayAsync(remoteUser.LogoURL)
                                                                 Using ms As New System.IO.MemoryStream(logoBytes)
-                                                                    cachedLogo = Image.FromStream(ms)
+                                                                    ' A copy, since an image read from a stream needs that stream for its lifetime.
+                                                                    cachedLogo = New Bitmap(Image.FromStream(ms))
                                                                 End Using
                                                             End Using
                                                         Catch ex As Exception
@@ -736,6 +740,8 @@ Public Class Form1
             System.Diagnostics.Debug.WriteLine("Load Error: " & ex.Message)
         End Try
 
+        ' Handles already attaches it: removed first, so that it stays attached once.
+        RemoveHandler Me.FormClosing, AddressOf Form1_FormClosing
         AddHandler Me.FormClosing, AddressOf Form1_FormClosing
         Me.Cursor = Cursors.Default
     End Sub
@@ -1000,8 +1006,10 @@ Public Class Form1
                 End If
                 ev.Graphics.DrawString(drow.Cells(0).Value?.ToString(), fontNormal, Brushes.Black, startX + 5, itemYPos)
                 ev.Graphics.DrawString(drow.Cells(1).Value?.ToString(), fontNormal, Brushes.Black, startX + 60, itemYPos)
-                ' CDec(Nothing) is 0, so an empty Price or Total prints as 0.00.
-                ev.Graphics.DrawString(CDec(drow.Cells(2).Value).ToString("N2"), fontNormal, Brushes.Black, startX + 500, itemYPos) ' Adjusted from 600
+                ' An empty or unreadable Price prints as 0.00, and so does an empty Total (CDec(Nothing) is 0).
+                Dim price As Decimal = 0
+                Decimal.TryParse(drow.Cells(2).Value?.ToString(), price)
+                ev.Graphics.DrawString(price.ToString("N2"), fontNormal, Brushes.Black, startX + 500, itemYPos) ' Adjusted from 600
                 ev.Graphics.DrawString(CDec(drow.Cells(3).Value).ToString("N2"), fontNormal, Brushes.Black, 800, itemYPos, rightAlign)
                 itemYPos += 25
                 'Item line separators
@@ -1011,6 +1019,12 @@ Public Class Form1
         End While
 
         ' --- Totals & Banking Block ---
+        ' After items on this page, blocks that would run past the footer at y=1060 go whole to the next page.
+        Dim bankingLineCount As Integer = If(u.CompanyBankingInfo, "").Split(New String() {"\n", vbCrLf}, StringSplitOptions.None).Length
+        If itemYPos > tableTopY + 30 AndAlso itemYPos + 165 + 18 * bankingLineCount + ev.Graphics.MeasureString(u.InvoiceTsCs, fontSmall).Height > 1060 Then
+            ev.HasMorePages = True
+            Return
+        End If
         itemYPos += 20
         ' Grand Total Block
         ev.Graphics.FillRectangle(accentBrush, 550, itemYPos, 250, 30)

@@ -1,5 +1,5 @@
 Public Class InvoiceItem
-    Public Property Quantity As Integer
+    Public Property Quantity As Decimal
     Public Property Description As String
     Public Property Price As Decimal
     ''' <summary>

@@ -42,7 +42,7 @@ Public Class LoginForm1
                                 "Update Required", MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
                 ' Open the download page
-                Dim psi As New ProcessStartInfo("http://203.0.113.10/~billing/WeldeRix/setup.exe") With {.UseShellExecute = True}
+                Dim psi As New ProcessStartInfo("https://203.0.113.10/~billing/WeldeRix/setup.exe") With {.UseShellExecute = True}
                 Process.Start(psi)
 
                 ' Close the application immediately

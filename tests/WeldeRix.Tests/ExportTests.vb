@@ -27,6 +27,23 @@ Public Class ExportTests
                               "Account: 1234567890", "Branch code: 250655", "Payment due within 30 days of the invoice date."}
             Assert.Contains(expected, text)
         Next
+
+        ' Twenty-one items, one of them priced with only a point: the totals, banking and terms move whole to a second page.
+        File.Delete(pdf)
+        Ui(Sub()
+               For item = 1 To 18
+                   f.dgvInvoiceItems.Rows.Add(1, "Bracket " & item, 10D, 10D)
+               Next
+               f.dgvInvoiceItems.Rows.Add(1, "Offcut", Nothing, Nothing)
+               TypeIntoItem(f, 20, 2, ".")
+           End Sub)
+        UiPost(Sub() f.btnExportPDF.PerformClick())
+        Assert.StartsWith(": Export Error: ", Dialog())
+        Dim pages = PdfText(pdf).Split(ChrW(12))
+        Assert.Contains("Offcut", pages(0))
+        For Each expected In {"Grand Total: R", "BANKING DETAILS", "Branch code: 250655", "Payment due within 30 days of the invoice date."}
+            Assert.Contains(expected, pages(1))
+        Next
     End Sub
 
     <Fact>

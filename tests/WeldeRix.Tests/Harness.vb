@@ -226,6 +226,15 @@ Public Module Harness
         WaitFor(Function() f.txtInvoiceNum.Text = number AndAlso f.txtAttention.Text <> "" AndAlso f.dgvInvoiceItems.Rows.Count > 1, "invoice " & number)
     End Sub
 
+    ''' <summary>On the UI thread: types text into an item cell as a user does, and moves to the first cell.</summary>
+    Public Sub TypeIntoItem(f As Global.WeldeRix.Form1, row As Integer, column As Integer, text As String)
+        f.dgvInvoiceItems.CurrentCell = f.dgvInvoiceItems.Rows(row).Cells(column)
+        f.dgvInvoiceItems.BeginEdit(True)
+        f.dgvInvoiceItems.EditingControl.Text = text
+        f.dgvInvoiceItems.EndEdit()
+        f.dgvInvoiceItems.CurrentCell = f.dgvInvoiceItems.Rows(0).Cells(0)
+    End Sub
+
     ''' <summary>The row of the history grid that shows column = value, if any.</summary>
     Public Function HistoryRow(f As Global.WeldeRix.Form1, column As String, value As String) As DataGridViewRow
         Return Ui(Function() f.dgvInvoices.Rows.Cast(Of DataGridViewRow)().FirstOrDefault(Function(r) CStr(r.Cells(column).Value) = value))

@@ -64,6 +64,21 @@ Public Class InvoiceTests
         Assert.Equal("", Ui(Function() f.txtClient.Text))
         Assert.Equal("INV-" & (CInt(number.Split("-"c)(1)) + 1).ToString("D4"), Ui(Function() f.txtInvoiceNum.Text))
 
+        ' A price of only a point and an emptied quantity are saved as 0.
+        Ui(Sub()
+               f.btnClear.PerformClick()
+               f.txtClient.Text = "Offcut Buyer"
+               f.dgvInvoiceItems.Rows.Add(Nothing, "Offcut", Nothing, Nothing)
+               TypeIntoItem(f, 0, 0, "3")
+               TypeIntoItem(f, 0, 0, "")
+               TypeIntoItem(f, 0, 2, ".")
+           End Sub)
+        UiPost(Sub() f.btnSave.PerformClick())
+        Assert.Equal(": New Invoice Saved!", Dialog())
+        Dim offcut = ServerInvoice("RemoteClient", "Offcut Buyer").Value("RemoteItems")(0)
+        Assert.Equal({0D, 0D, 0D}, {offcut.Value(Of Decimal)("Quantity"), offcut.Value(Of Decimal)("Price"), offcut.Value(Of Decimal)("LineTotal")})
+        WaitFor(Function() HistoryRow(f, "Client", "Offcut Buyer") IsNot Nothing, "the saved invoice in the history")
+
         Dim count = Db(Invoices).Count()
         SelectInvoice(f, "INV-0012")
         Ui(Sub() f.txtClient.Text = "Umhlanga Marine (Pty) Ltd")

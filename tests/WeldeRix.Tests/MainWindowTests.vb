@@ -1,5 +1,6 @@
 Imports System.Drawing
 Imports System.IO
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
 Imports WeldeRix
@@ -24,6 +25,20 @@ Public Class MainWindowTests
         Assert.Contains("Account: 1234567890", settings.CompanyBankingDetails)
         Assert.Equal({"Qty", "Work done", "Rate", "Amount"}, {settings.ItemCol1, settings.ItemCol2, settings.ItemCol3, settings.ItemCol4})
         Assert.Equal(80, CType(PrivateField(f, "cachedLogo"), Image).Width)
+
+        ' A history that cannot be read (here: nothing listens at the database's address) is told to the user.
+        Dim invoicesDatabase = f.GetType().GetField("fbClient", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim host = Environment.GetEnvironmentVariable("FIREBASE_DATABASE_EMULATOR_HOST")
+        Environment.SetEnvironmentVariable("FIREBASE_DATABASE_EMULATOR_HOST", "127.0.0.1:1")
+        Dim reachable = invoicesDatabase.GetValue(f)
+        invoicesDatabase.SetValue(f, New Firebase.Database.FirebaseClient(settings.FBDBURL))
+        Environment.SetEnvironmentVariable("FIREBASE_DATABASE_EMULATOR_HOST", host)
+        Try
+            UiPost(Sub() f.GetType().GetMethod("LoadGrid", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing))
+            Assert.StartsWith(": Error loading invoices: ", Dialog())
+        Finally
+            invoicesDatabase.SetValue(f, reachable)
+        End Try
     End Sub
 
     <Fact>
