@@ -226,14 +226,20 @@ Public Module Harness
         WaitFor(Function() f.txtInvoiceNum.Text = number AndAlso f.txtAttention.Text <> "" AndAlso f.dgvInvoiceItems.Rows.Count > 1, "invoice " & number)
     End Sub
 
-    ''' <summary>On the UI thread: types text into an item cell as a user does, and moves to the first cell.</summary>
-    Public Sub TypeIntoItem(f As Global.WeldeRix.Form1, row As Integer, column As Integer, text As String)
+    ''' <summary>
+    ''' On the UI thread: types text into an item cell as a user does, then presses key if one is given, and
+    ''' moves to the first cell. Tells whether the key got through.
+    ''' </summary>
+    Public Function TypeIntoItem(f As Global.WeldeRix.Form1, row As Integer, column As Integer, text As String, Optional key As Char = Nothing) As Boolean
         f.dgvInvoiceItems.CurrentCell = f.dgvInvoiceItems.Rows(row).Cells(column)
         f.dgvInvoiceItems.BeginEdit(True)
         f.dgvInvoiceItems.EditingControl.Text = text
+        Dim press As New KeyPressEventArgs(key)
+        If key <> Nothing Then Raise(f.dgvInvoiceItems.EditingControl, "OnKeyPress", press)
         f.dgvInvoiceItems.EndEdit()
         f.dgvInvoiceItems.CurrentCell = f.dgvInvoiceItems.Rows(0).Cells(0)
-    End Sub
+        Return Not press.Handled
+    End Function
 
     ''' <summary>The row of the history grid that shows column = value, if any.</summary>
     Public Function HistoryRow(f As Global.WeldeRix.Form1, column As String, value As String) As DataGridViewRow

@@ -34,16 +34,8 @@ Public Class InvoiceTests
                f.dgvInvoiceItems.Rows.Add(3, "Weld bracket", Nothing, Nothing)
                f.dgvInvoiceItems.Rows.Add(2, "Paint", 10D, 20D)
            End Sub)
-        ' Each edit types text into a cell, then presses key, and tells whether the key got through.
-        Dim typed = Function(column As Integer, text As String, key As Char) Ui(Function()
-                                                                                   f.dgvInvoiceItems.CurrentCell = f.dgvInvoiceItems.Rows(0).Cells(column)
-                                                                                   f.dgvInvoiceItems.BeginEdit(True)
-                                                                                   f.dgvInvoiceItems.EditingControl.Text = text
-                                                                                   Dim press As New KeyPressEventArgs(key)
-                                                                                   Raise(f.dgvInvoiceItems.EditingControl, "OnKeyPress", press)
-                                                                                   f.dgvInvoiceItems.EndEdit()
-                                                                                   Return Not press.Handled
-                                                                               End Function)
+        ' Each edit types text into a cell of the first row, then presses key, and tells whether the key got through.
+        Dim typed = Function(column As Integer, text As String, key As Char) Ui(Function() TypeIntoItem(f, 0, column, text, key))
         Assert.False(typed(2, "12.5", "a"c))
         Assert.False(typed(2, "12.5", "."c))
         Assert.True(typed(2, "12.5", "7"c))
