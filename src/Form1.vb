@@ -538,11 +538,11 @@ Public Class Form1
 
     Private Async Function LoadGrid() As Task
         Try
-            Dim companyName As String = My.Settings.CurrentCompany
+            Dim companyNode As String = My.Settings.CurrentCompany
 
             ' FIX 1: Query the nested path for the correct company node
             Dim results As IReadOnlyCollection(Of FirebaseObject(Of FinalInvoiceData)) =
-                Await fbClient.Child("Invoices").Child(companyName).OnceAsync(Of FinalInvoiceData)()
+                Await fbClient.Child("Invoices").Child(companyNode).OnceAsync(Of FinalInvoiceData)()
 
             ' FIX 2: Explicitly type the DataSource as a List of Anonymous Objects
             dgvInvoices.DataSource = results.Select(Function(x)
@@ -585,8 +585,8 @@ Public Class Form1
             dgvInvoiceItems.Rows.Clear()
 
             ' Correctly path to Invoices -> Company -> InvoiceID
-            Dim companyName As String = My.Settings.CurrentCompany
-            Dim invoiceData As FinalInvoiceData = Await fbClient.Child("Invoices").Child(companyName).Child(invoiceKey).OnceSingleAsync(Of FinalInvoiceData)()
+            Dim companyNode As String = My.Settings.CurrentCompany
+            Dim invoiceData As FinalInvoiceData = Await fbClient.Child("Invoices").Child(companyNode).Child(invoiceKey).OnceSingleAsync(Of FinalInvoiceData)()
 
             If invoiceData IsNot Nothing Then
                 ' FIX: This MUST populate the Form's boxes, NOT the Grid Row logic
