@@ -35,7 +35,7 @@ Public Class Form1
         ev.Graphics.DrawLine(Pens.LightGray, startX, footerY, 750, footerY)
 
         ' Draw Text
-        ev.Graphics.DrawString("© WeldeRix | 2025.", fontSmall, Brushes.LightGray, CSng(startX), CSng(footerY + 5))
+        ev.Graphics.DrawString("© WeldeRix | 2025.", fontSmall, Brushes.LightGray, startX, footerY + 5)
     End Sub
 
     ''' <summary>
@@ -232,7 +232,7 @@ Public Class Form1
         ev.Graphics.DrawLine(Pens.LightGray, startX, footerY, 750, footerY)
 
         ' Draw Text: (String, Font, Brush, X, Y)
-        ev.Graphics.DrawString("© WeldeRix | 2025", fontSmall, Brushes.LightGray, CSng(startX), CSng(footerY + 5))
+        ev.Graphics.DrawString("© WeldeRix | 2025", fontSmall, Brushes.LightGray, startX, footerY + 5)
     End Sub
 
     Private Sub ContactWeldeRixToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ContactWeldeRixToolStripMenuItem.Click
@@ -939,8 +939,8 @@ Public Class Form1
 
         If cachedLogo IsNot Nothing Then
             ' --- SCALING LOGIC (Handled in the Drawing Event) ---
-            Dim percentWidth As Double = CDbl(maxLogoWidth) / CDbl(cachedLogo.Width)
-            Dim percentHeight As Double = CDbl(maxLogoHeight) / CDbl(cachedLogo.Height)
+            Dim percentWidth As Double = maxLogoWidth / cachedLogo.Width
+            Dim percentHeight As Double = maxLogoHeight / cachedLogo.Height
             ' The scale is the smaller of the two fits, capped at 1.0 so small logos are never
             ' enlarged. Example: an 800x100 logo gives min(0.5, 2.0, 1.0) = 0.5 and is drawn at
             ' 400x50; a 150x80 logo gives 1.0 and stays 150x80.
