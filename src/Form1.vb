@@ -26,7 +26,7 @@ Public Class Form1
 
     ' --- PRINTING LOGIC ---
     ' ---------------------------
-    ' NEW: Standardized Footer Function
+    ' Standardized Footer Function
     ' ---------------------------
     Private Sub DrawBranding(ev As Drawing.Printing.PrintPageEventArgs, startX As Integer, fontSmall As Drawing.Font)
         Dim footerY As Integer = 1050 ' Standardized Y-coordinate for the line
@@ -168,7 +168,7 @@ Public Class Form1
         dgvInvoiceItems.Columns(2).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
         dgvInvoiceItems.Columns(3).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
 
-        ' NEW: Force the Total column to be read-only immediately
+        ' Force the Total column to be read-only immediately
         dgvInvoiceItems.Columns(3).ReadOnly = True
     End Sub
     Private Sub dgvInvoiceItems_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles dgvInvoiceItems.CellEndEdit
@@ -276,12 +276,12 @@ Public Class Form1
         ' Check if the text is the Placeholder or Empty
         If txtSearchInvoices.Text = "Search by Client or Invoice #..." Then Exit Sub
 
-        ' CRITICAL FIX: If the text is empty, make sure all rows are visible
+        ' If the text is empty, make sure all rows are visible
         ' Also, ensure that we check for nulls when searching
         dgvInvoices.CurrentCell = Nothing
 
         For Each row As DataGridViewRow In dgvInvoices.Rows
-            ' CRITICAL FIX: Make sure the row is not a null/New row before accessing cells
+            ' Make sure the row is not a null/New row before accessing cells
             If row.IsNewRow Then Continue For
 
             ' Column 1 is Invoice #
@@ -540,11 +540,11 @@ Public Class Form1
         Try
             Dim companyNode As String = My.Settings.CurrentCompany
 
-            ' FIX 1: Query the nested path for the correct company node
+            ' Query the nested path for the correct company node
             Dim results As IReadOnlyCollection(Of FirebaseObject(Of FinalInvoiceData)) =
                 Await fbClient.Child("Invoices").Child(companyNode).OnceAsync(Of FinalInvoiceData)()
 
-            ' FIX 2: Explicitly type the DataSource as a List of Anonymous Objects
+            ' Explicitly type the DataSource as a List of Anonymous Objects
             dgvInvoices.DataSource = results.Select(Function(x)
                                                         ' The property names become the column names Key,
                                                         ' Invoice, Client and Total that other handlers look
@@ -553,7 +553,7 @@ Public Class Form1
                                                         Return New With {
                 .Key = x.Key,                  ' The Firebase Key (Hidden)
                 .Invoice = x.Object.RemoteInvNum,
-                .Client = x.Object.RemoteClient,   ' <--- NEW COLUMN MAPPING
+                .Client = x.Object.RemoteClient,
                 .Total = x.Object.RemoteGrandTotal  ' <--- Current Amount Due
             }
                                                     End Function).ToList()
@@ -589,7 +589,7 @@ Public Class Form1
             Dim invoiceData As FinalInvoiceData = Await fbClient.Child("Invoices").Child(companyNode).Child(invoiceKey).OnceSingleAsync(Of FinalInvoiceData)()
 
             If invoiceData IsNot Nothing Then
-                ' FIX: This MUST populate the Form's boxes, NOT the Grid Row logic
+                ' This MUST populate the Form's boxes, NOT the Grid Row logic
                 txtAttention.Text = If(invoiceData.RemoteAtt, "")
                 txtAttEmail.Text = If(invoiceData.RemoteAttEmail, "")
                 txtAttMobile.Text = If(invoiceData.RemoteAttMobile, "")
@@ -612,7 +612,7 @@ Public Class Form1
             Try
                 Dim row As DataGridViewRow = dgvInvoices.Rows(e.RowIndex)
 
-                ' FIX: Explicitly store the Firebase Push Key
+                ' Explicitly store the Firebase Push Key
                 currentKey = row.Cells("Key").Value.ToString()
 
                 ' Load top-level fields using the DGV Header Text
@@ -658,7 +658,7 @@ Public Class Form1
 
                     My.Settings.Save()
 
-                    ' INSTANT LOGO FIX: Trigger the background task to update cachedLogo RAM
+                    ' Trigger the background task to update cachedLogo RAM
                     If Not String.IsNullOrEmpty(remoteUser.LogoURL) Then
                         ' Download the logo in the background and keep it in memory
                         logoDownloadTask = Task.Run(Async Function()
@@ -764,7 +764,7 @@ Public Class Form1
                 ' string comparison would get wrong. A malformed version makes New Version throw,
                 ' and the error is only logged.
                 If latestVersion > currentVersion Then
-                    ' MODIFIED MESSAGE: Simple notice to run the installer, no direct link.
+                    ' Simple notice to run the installer, no direct link.
                     Dim updateMsg As String = "A new version (" & latestVer & ") is available!" & vbCrLf & vbCrLf &
                                         "Please run the new setup file provided by WeldeRix Support."
 
@@ -787,7 +787,7 @@ Public Class Form1
             Try
                 Dim companyNode As String = My.Settings.CurrentCompany
 
-                ' FIX: TRUE CASCADE DELETE via Root Node selection
+                ' TRUE CASCADE DELETE via Root Node selection
                 Await fbClient.Child("Invoices").Child(companyNode).Child(currentKey).DeleteAsync()
 
                 MessageBox.Show("Invoice deleted successfully.")
@@ -865,7 +865,7 @@ Public Class Form1
             ' This 'Await' forces the program to stop here until the PDF is 100% on the disk
             Await GenerateInvoiceFile(pdfPath)
 
-            ' --- NEW RETRY LOOP HERE ---
+            ' --- RETRY LOOP ---
             Dim retries As Integer = 0
             ' Waits up to 10 x 500 ms = 5 seconds for the file to appear. If it is still missing,
             ' the mail is opened anyway.
@@ -931,7 +931,7 @@ Public Class Form1
         Dim rightAlign As New StringFormat() With {.Alignment = StringAlignment.Far}
         Dim centerAlign As New StringFormat() With {.Alignment = StringAlignment.Center}
 
-        ' --- FIX: LOGO DRAWING USING THE RAM CACHE ---
+        ' --- LOGO DRAWING USING THE RAM CACHE ---
         ' Logo Config (Max dimensions before scaling)
         Dim actualLogoHeight As Integer = 0
         Dim maxLogoWidth As Integer = 400
