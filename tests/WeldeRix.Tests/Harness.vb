@@ -97,7 +97,7 @@ Public Module Harness
             mySettings.FBDBURL = settings.Settings.Get("FBDBURL").Value.ValueXml.InnerText
             LoginsBefore = Db($"users/{User}/LogInCount").ToObject(Of Integer)()
             UiPost(Sub()
-                       Dim login = Global.WeldeRix.My.MyProject.Forms.LoginForm1
+                       Dim login = Harness.Login()
                        login.Show()
                        login.txtUsername.Text = User.ToUpper()
                        login.txtPassword.Text = Password
@@ -218,7 +218,7 @@ Public Module Harness
     ''' <summary>Clicks a history row as a user does, and waits until its items have loaded.</summary>
     Public Sub SelectInvoice(f As Global.WeldeRix.Form1, number As String)
         Ui(Sub() f.btnClear.PerformClick())
-        Dim row = Ui(Function() f.dgvInvoices.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("Invoice").Value) = number).Index)
+        Dim row = HistoryRow(f, "Invoice", number).Index
         UiPost(Sub()
                    f.dgvInvoices.CurrentCell = f.dgvInvoices.Rows(row).Cells(1)
                    Raise(f.dgvInvoices, "OnCellClick", New DataGridViewCellEventArgs(1, row))
